@@ -533,7 +533,7 @@ Friend Class ucLoadedVehicle
         NodeFileName &= CurrentNode.NodeID.ToString("X")
 
         ModuleDictionary.TryGetValue(CurrentNode.NodeID, ModuleName)
-        If ModuleName.Length > 0 Then
+        If Not String.IsNullOrEmpty(ModuleName) Then
             NodeFileName &= "_" & ModuleName
         End If
         NodeFileName &= ".abt"
