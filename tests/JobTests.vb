@@ -132,6 +132,18 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub ModulesAreNamedFromTheIniFileBesideTheProgram()
+        Using F = NewMain()
+            CallPrivate(F.ucLoadedVehicle1, "LoadABFile", WriteFile(".ab", AB.Replace("</BCE_MODULE>", "<DATA LABEL=""7AB-01-01""><CODE>00</CODE></DATA></BCE_MODULE>")))
+
+            Assert.Equal({"726 (BCM)", "7AB ()", "7E0 (PCM)"}, F.ucLoadedVehicle1.cmbModules.Items.Cast(Of String))
+            Assert.StartsWith("Module=726 (BCM)", F.ucLoadedVehicle1.rtbNodeData.Text)
+            DismissingDialogs(Sub() CallPrivate(F.ucLoadedVehicle1, "btnSave_Click", Nothing, EventArgs.Empty))
+            Assert.Equal(VIN & "_726_BCM.abt", F.ucLoadedVehicle1.dlgSaveFile.FileName)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FilesThatCannotBeReadReportAnExceptionAndTheProgramGoesOn()
         Using F = NewMain()
             CallPrivate(F.ucLoadedVehicle1, "LoadABFile", WriteFile(".ab", "not xml"))
