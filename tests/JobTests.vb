@@ -24,11 +24,22 @@ Public Class JobTests
         Target.GetType.GetMethod(Name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Target, Args)
     End Sub
 
+    Private Shared Function TempFile(ByVal Extension As String) As String
+        Return Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & Extension)
+    End Function
+
     Private Shared Function WriteFile(ByVal Extension As String, ByVal Text As String) As String
-        Dim sFile As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & Extension)
+        Dim sFile As String = TempFile(Extension)
         File.WriteAllText(sFile, Text)
         Return sFile
     End Function
+
+    ''' <summary>
+    ''' Loads Text into Pane as a factory .ab file, as btnLoad_Click does for that extension.
+    ''' </summary>
+    Private Shared Sub LoadAB(ByVal Pane As Object, ByVal Text As String)
+        CallPrivate(Pane, "LoadABFile", WriteFile(".ab", Text))
+    End Sub
 
     ''' <summary>
     ''' Runs Action while a timer answers every modal box that it opens with Cancel.
@@ -57,7 +68,7 @@ Public Class JobTests
     <Fact>
     Public Sub LoadsFactoryFile()
         Using F = NewMain()
-            CallPrivate(F.ucLoadedVehicle1, "LoadABFile", WriteFile(".ab", AB))
+            LoadAB(F.ucLoadedVehicle1, AB)
 
             Assert.Contains("Vehicle VIN=" & VIN, F.txtStatus.Text)
             Assert.Contains("New module=0726", F.txtStatus.Text)
@@ -73,7 +84,7 @@ Public Class JobTests
     <Fact>
     Public Sub LoadsAbtFileIntoItsModule()
         Using F = NewMain()
-            CallPrivate(F.ucLoadedVehicle1, "LoadABFile", WriteFile(".ab", AB))
+            LoadAB(F.ucLoadedVehicle1, AB)
             F.ucLoadedVehicle1.cmbModules.SelectedIndex = 1
             F.ucLoadedVehicle1.LoadABTFile(WriteFile(".abt", ";Block 1" & vbCrLf & "726G1G12A2B2A2A2A9F" & vbCrLf & "XYZ" & vbCrLf))
 
@@ -88,8 +99,8 @@ Public Class JobTests
     <Fact>
     Public Sub SelectingAModuleMovesTheOtherPaneAndMarksDifferingDigits()
         Using F = NewMain()
-            CallPrivate(F.ucLoadedVehicle1, "LoadABFile", WriteFile(".ab", AB))
-            CallPrivate(F.ucLoadedVehicle2, "LoadABFile", WriteFile(".ab", AB.Replace("56AB", "56AC")))
+            LoadAB(F.ucLoadedVehicle1, AB)
+            LoadAB(F.ucLoadedVehicle2, AB.Replace("56AB", "56AC"))
             F.ucLoadedVehicle2.cmbModules.SelectedIndex = 1
 
             For Each Box In {F.ucLoadedVehicle1.rtbNodeData, F.ucLoadedVehicle2.rtbNodeData}
@@ -105,7 +116,7 @@ Public Class JobTests
     <Fact>
     Public Sub ShowBinaryAddsABinaryRowUnderEachBlock()
         Using F = NewMain()
-            CallPrivate(F.ucLoadedVehicle1, "LoadABFile", WriteFile(".ab", AB))
+            LoadAB(F.ucLoadedVehicle1, AB)
             F.chkBinary.Checked = True
 
             Dim Lines = F.ucLoadedVehicle1.rtbNodeData.Lines
@@ -117,9 +128,9 @@ Public Class JobTests
 
     <Fact>
     Public Sub SavedModuleLoadsBackIntoTheOtherPane()
-        Dim sFile As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".abt")
+        Dim sFile As String = TempFile(".abt")
         Using F = NewMain()
-            CallPrivate(F.ucLoadedVehicle1, "LoadABFile", WriteFile(".ab", AB))
+            LoadAB(F.ucLoadedVehicle1, AB)
             DismissingDialogs(Sub() CallPrivate(F.ucLoadedVehicle1, "btnSave_Click", Nothing, EventArgs.Empty))
             Assert.StartsWith(VIN & "_726", F.ucLoadedVehicle1.dlgSaveFile.FileName)
             DismissingDialogs(Sub() CallPrivate(F.ucLoadedVehicle1, "SaveABTFile", sFile))
@@ -134,7 +145,7 @@ Public Class JobTests
     <Fact>
     Public Sub ModulesAreNamedFromTheIniFileBesideTheProgram()
         Using F = NewMain()
-            CallPrivate(F.ucLoadedVehicle1, "LoadABFile", WriteFile(".ab", AB.Replace("</BCE_MODULE>", "<DATA LABEL=""7AB-01-01""><CODE>00</CODE></DATA></BCE_MODULE>")))
+            LoadAB(F.ucLoadedVehicle1, AB.Replace("</BCE_MODULE>", "<DATA LABEL=""7AB-01-01""><CODE>00</CODE></DATA></BCE_MODULE>"))
 
             Assert.Equal({"726 (BCM)", "7AB ()", "7E0 (PCM)"}, F.ucLoadedVehicle1.cmbModules.Items.Cast(Of String))
             Assert.StartsWith("Module=726 (BCM)", F.ucLoadedVehicle1.rtbNodeData.Text)
@@ -146,11 +157,11 @@ Public Class JobTests
     <Fact>
     Public Sub FilesThatCannotBeReadReportAnExceptionAndTheProgramGoesOn()
         Using F = NewMain()
-            CallPrivate(F.ucLoadedVehicle1, "LoadABFile", WriteFile(".ab", "not xml"))
-            F.ucLoadedVehicle2.LoadABTFile(Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & ".abt"))
+            LoadAB(F.ucLoadedVehicle1, "not xml")
+            F.ucLoadedVehicle2.LoadABTFile(TempFile(".abt"))
             Assert.Equal(2, F.txtStatus.Lines.Count(Function(L) L.StartsWith("Exception: ")))
 
-            CallPrivate(F.ucLoadedVehicle1, "LoadABFile", WriteFile(".ab", AB))
+            LoadAB(F.ucLoadedVehicle1, AB)
             Assert.Equal(2, F.ucLoadedVehicle1.cmbModules.Items.Count)
         End Using
     End Sub
