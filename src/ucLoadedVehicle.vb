@@ -423,7 +423,7 @@ Friend Class ucLoadedVehicle
                 rtbNodeData.AppendText(vbCrLf)
 
                 If fBinary Then
-                    For I As Integer = 0 To cData.Data.Count - 2
+                    For I As Integer = 0 To cData.Data.Count - 1
                         If I = 0 Then
                             ' Six spaces line up with the "BB-GG " prefix of the hex row
                             ' (2+1+2+1).

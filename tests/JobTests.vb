@@ -121,8 +121,8 @@ Public Class JobTests
 
             Dim Lines = F.ucLoadedVehicle1.rtbNodeData.Lines
             Dim Row As Integer = Array.FindIndex(Lines, Function(L) L.StartsWith("01-01 "))
-            Assert.Equal("      00101010 00101010 00101010 00101010 00101010 ", Lines(Row + 1))
-            Assert.Equal("      00000001 ", Lines(Row + 3))
+            Assert.Equal("      00101010 00101010 00101010 00101010 00101010 10011111 ", Lines(Row + 1))
+            Assert.Equal("      00000001 00000010 ", Lines(Row + 3))
         End Using
     End Sub
 
