@@ -80,7 +80,7 @@ Friend Class ucLoadedVehicle
         fCurrentNode = Nothing
 
         Try
-            Using Reader As XmlReader = XmlReader.Create(Filename)
+            Using Reader As XmlReader = XmlReader.Create(Filename, New XmlReaderSettings With {.IgnoreWhitespace = True})
                 While Reader.Read
                     ThisElement = Reader.Name.ToUpper
                     ' The LABEL attribute is read for every node but only used for DATA elements.

@@ -78,6 +78,9 @@ Public Class JobTests
             Assert.StartsWith("7E0 (", Items(1))
             Assert.Contains("01-01 2A2A 2A2A 2A9F", F.ucLoadedVehicle1.rtbNodeData.Text)
             Assert.DoesNotContain("FFFF", F.ucLoadedVehicle1.rtbNodeData.Text)
+
+            LoadAB(F.ucLoadedVehicle2, AB.Replace("><", ">" & vbCrLf & "  <"))
+            Assert.Equal(F.ucLoadedVehicle1.rtbNodeData.Text, F.ucLoadedVehicle2.rtbNodeData.Text)
         End Using
     End Sub
 
