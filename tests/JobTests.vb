@@ -154,6 +154,10 @@ Public Class JobTests
             Assert.StartsWith("Module=726 (BCM)", F.ucLoadedVehicle1.rtbNodeData.Text)
             DismissingDialogs(Sub() CallPrivate(F.ucLoadedVehicle1, "btnSave_Click", Nothing, EventArgs.Empty))
             Assert.Equal(VIN & "_726_BCM.abt", F.ucLoadedVehicle1.dlgSaveFile.FileName)
+
+            F.ucLoadedVehicle1.cmbModules.SelectedIndex = 1
+            DismissingDialogs(Sub() CallPrivate(F.ucLoadedVehicle1, "btnSave_Click", Nothing, EventArgs.Empty))
+            Assert.Equal(VIN & "_7AB.abt", F.ucLoadedVehicle1.dlgSaveFile.FileName)
         End Using
     End Sub
 
