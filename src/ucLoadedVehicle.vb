@@ -65,11 +65,11 @@ Friend Class ucLoadedVehicle
     Private Sub LoadABFile(ByVal Filename As String)
         Dim CurrentModule As cNode = Nothing
         Dim CurrentData As Node_Data = Nothing
-        Dim DataSize As UShort
-        Dim DataOffset As UShort
-        Dim BitMask As UShort
+        Dim Block As UShort
+        Dim NodeID As UShort
+        Dim Group As UShort
         Dim ReadState As Read_State = Read_State.None
-        Dim NodeElement As String
+        Dim DataLabel As String
         Dim Parms() As String
         Dim ThisElement As String
 
@@ -84,7 +84,7 @@ Friend Class ucLoadedVehicle
                 While Reader.Read
                     ThisElement = Reader.Name.ToUpper
                     ' The LABEL attribute is read for every node but only used for DATA elements.
-                    NodeElement = Reader("LABEL")
+                    DataLabel = Reader("LABEL")
                     If Reader.IsStartElement Then
                         Select Case ThisElement
                             ' ReadState persists, so later elements keep the last section state
@@ -109,27 +109,27 @@ Friend Class ucLoadedVehicle
 
                             Case Read_State.ModuleData
                                 If ThisElement = "DATA" Then
-                                    ' A label has the form "offset-size-mask". The first part is
+                                    ' A label has the form "node-block-group". The first part is
                                     ' hex and the other two are decimal, so "726-1-2" gives node
-                                    ' 726, size 1, mask 2.
-                                    Parms = NodeElement.Split("-"c)
+                                    ' 726, block 1, group 2.
+                                    Parms = DataLabel.Split("-"c)
                                     Try
                                         If Parms.Count() <> 3 Then
                                             Throw New Exception("Data element error")
                                         End If
 
-                                        DataOffset = UShort.Parse(Parms(0), Globalization.NumberStyles.HexNumber)
-                                        DataSize = UShort.Parse(Parms(1))
-                                        BitMask = UShort.Parse(Parms(2))
+                                        NodeID = UShort.Parse(Parms(0), Globalization.NumberStyles.HexNumber)
+                                        Block = UShort.Parse(Parms(1))
+                                        Group = UShort.Parse(Parms(2))
 
                                         ' The module is looked up again only when the node changes
                                         ' between DATA elements.
-                                        If (CurrentModule Is Nothing) OrElse (CurrentModule.NodeID <> DataOffset) Then
-                                            CurrentModule = Vehicle.FindNode(DataOffset, True)
+                                        If (CurrentModule Is Nothing) OrElse (CurrentModule.NodeID <> NodeID) Then
+                                            CurrentModule = Vehicle.FindNode(NodeID, True)
                                             Status("New module=" & CurrentModule.NodeID.ToString("X4"))
                                         End If
 
-                                        CurrentData = CurrentModule.FindNodeData(DataSize, BitMask, True)
+                                        CurrentData = CurrentModule.FindNodeData(Block, Group, True)
 
                                     Catch ex As Exception
                                         ' Both are cleared on a bad label, so the CODE that
