@@ -178,36 +178,36 @@ Friend Class ucLoadedVehicle
 
     Public Sub LoadABTFile(ByVal Filename As String)
         Dim CurrentModule As cNode = Nothing
-        Dim Offset As UShort = 0
-        Dim ThisElement As String
+        Dim NodeID As UShort = 0
+        Dim ThisLine As String
         Dim Value As String
         Dim CurrentData As Node_Data
-        Dim DataOffset As UShort
-        Dim DataBitmask As UShort
-        Dim sData As String
-        Dim sOffset As String
-        Dim sBitmask As String
-        Dim iData_H As Integer
-        Dim iOffset_H As Integer
+        Dim Block As UShort
+        Dim Group As UShort
+        Dim sNodeID As String
+        Dim sBlock As String
+        Dim sGroup As String
+        Dim iBlock_H As Integer
+        Dim iGroup_H As Integer
 
         Try
             ' Unlike LoadABFile, the vehicle is not reset here, so this file adds to or replaces
             ' one module in whatever is already loaded.
             Using R As New StreamReader(Filename)
                 While Not R.EndOfStream
-                    ThisElement = R.ReadLine
-                    Value = ThisElement.Trim.ToUpper
+                    ThisLine = R.ReadLine
+                    Value = ThisLine.Trim.ToUpper
                     If Not Value.StartsWith(";") Then
-                        sData = String.Empty
-                        iData_H = 0
-                        sOffset = String.Empty
-                        iOffset_H = 0
-                        sBitmask = String.Empty
+                        sNodeID = String.Empty
+                        iBlock_H = 0
+                        sBlock = String.Empty
+                        iGroup_H = 0
+                        sGroup = String.Empty
 
                         ' Leading hex digits are the node ID. The loop stops at the first letter
                         ' from G up, because those letters are not in HexChars.
                         While (Value.Length > 0) AndAlso (HexChars.Contains(Value(0)))
-                            sData &= Value(0)
+                            sNodeID &= Value(0)
                             Value = Value.Remove(0, 1)
                         End While
 
@@ -215,43 +215,43 @@ Friend Class ucLoadedVehicle
                             ' A letter from G upward carries a high nibble worth 16 each, as
                             ' written by SaveABTFile: "G" adds 0 and "H" adds 16, so "H3" gives
                             ' 19.
-                            iData_H = (Asc(Value(0)) - 71) * 16
+                            iBlock_H = (Asc(Value(0)) - 71) * 16
                             Value = Value.Remove(0, 1)
                         End If
                         If Value.Length > 0 Then
-                            sOffset = Value(0)
+                            sBlock = Value(0)
                             Value = Value.Remove(0, 1)
                         End If
                         If Value.Length > 0 Then
-                            iOffset_H = (Asc(Value(0)) - 71) * 16
+                            iGroup_H = (Asc(Value(0)) - 71) * 16
                             Value = Value.Remove(0, 1)
                         End If
                         If Value.Length > 0 Then
-                            sBitmask = Value(0)
+                            sGroup = Value(0)
                             Value = Value.Remove(0, 1)
                         End If
 
-                        If (sData.Length > 0) AndAlso (sOffset.Length > 0) AndAlso (sBitmask.Length > 0) Then
+                        If (sNodeID.Length > 0) AndAlso (sBlock.Length > 0) AndAlso (sGroup.Length > 0) Then
                             ' Only the first valid line picks the module and clears its data. All
                             ' later lines go into that same module, whatever node digits they
                             ' carry.
-                            If Offset = 0 Then
-                                Offset = UShort.Parse(sData, Globalization.NumberStyles.HexNumber)
-                                CurrentModule = Vehicle.FindNode(Offset, True)
+                            If NodeID = 0 Then
+                                NodeID = UShort.Parse(sNodeID, Globalization.NumberStyles.HexNumber)
+                                CurrentModule = Vehicle.FindNode(NodeID, True)
                                 CurrentModule.DataList.Clear()
                             End If
 
                             ' The value after the first letter becomes the block and the value
                             ' after the second becomes the group. For example, "726G1G2AABB" gives
                             ' node 726, block 1, group 2 and data AA BB.
-                            DataOffset = UShort.Parse(sOffset, Globalization.NumberStyles.HexNumber) + iData_H
-                            DataBitmask = UShort.Parse(sBitmask.Substring(0, 1), Globalization.NumberStyles.HexNumber) + iOffset_H
-                            CurrentData = CurrentModule.FindNodeData(DataOffset, DataBitmask, True)
+                            Block = UShort.Parse(sBlock, Globalization.NumberStyles.HexNumber) + iBlock_H
+                            Group = UShort.Parse(sGroup, Globalization.NumberStyles.HexNumber) + iGroup_H
+                            CurrentData = CurrentModule.FindNodeData(Block, Group, True)
 
                             ' Whatever is left of the line after the group digit is the data hex.
                             ProcessData(Value, CurrentData.Data)
                         Else
-                            Status("Parse error: " & ThisElement)
+                            Status("Parse error: " & ThisLine)
                         End If
                     End If
                 End While
@@ -259,8 +259,8 @@ Friend Class ucLoadedVehicle
                 R.Close()
             End Using
 
-            ' This selects the module that was loaded. If no line parsed, Offset stays 0.
-            ShowModules(Offset)
+            ' This selects the module that was loaded. If no line parsed, NodeID stays 0.
+            ShowModules(NodeID)
 
         Catch ex As Exception
             Status("Exception: " & ex.Message)
