@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Xml
-Imports ABTypes
+Imports FordAsBuiltTool.ABTypes
 
 Friend Class ucLoadedVehicle
     Public Event VehicleStatus(ByVal sStatus As String)
