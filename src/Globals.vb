@@ -16,7 +16,7 @@ Module Globals
                 Try
                     ' Keys are hex node IDs; non-hex or duplicate keys throw and are skipped.
                     Dim iNodeID As UInt16 = UInt16.Parse(k, Globalization.NumberStyles.HexNumber)
-                    Dim sNodeName As String = FordAsBuiltTool.IniFile.ReadINIFile("Modules", k, "", sINIFile)
+                    Dim sNodeName As String = IniFile.ReadINIFile("Modules", k, "", sINIFile)
                     ModuleDictionary.Add(iNodeID, sNodeName)
                 Catch ex As Exception
                 End Try

@@ -47,7 +47,7 @@ Module IniFile
     Public Function ReadINIFile(ByVal Section As String, ByVal Key As String, ByVal DefaultValue As String, ByVal FileName As String, Optional ByVal Unicode As Boolean = False, Optional ByVal ForceOut As Boolean = False) As String
         ' The buffer is pre-sized to 4096 characters because the call writes into the string;
         ' longer values come back truncated.
-        Dim sTemp As String = New [String](" "c, 4096)
+        Dim sTemp As String = New String(" "c, 4096)
         Dim iResult As UInteger
         Dim sReturnString As String
 
@@ -85,7 +85,7 @@ Module IniFile
     End Function
 
     Public Function SectionExists(ByVal Section As String, ByVal FileName As String) As Boolean
-        Dim sTemp As String = New [String](" "c, 4096)
+        Dim sTemp As String = New String(" "c, 4096)
         Dim iResult As UInteger
         ' A section with no lines returns zero, so it reports False as though absent.
         iResult = GetPrivateProfileSection(Section, sTemp, 4096, FileName)
@@ -95,7 +95,7 @@ Module IniFile
     Public Function SectionKeys(ByVal Section As String, ByVal FileName As String, ByRef Keys() As String) As Boolean
         ' The buffer is null-filled so a missing section or the end of the list leaves a null at
         ' position 0, which ends the loop.
-        Dim sReturnString As String = New [String](Chr(0), 4096)
+        Dim sReturnString As String = New String(Chr(0), 4096)
         GetPrivateProfileSection(Section, sReturnString, 4096, FileName)
 
         Do
@@ -119,7 +119,7 @@ Module IniFile
     End Function
 
     Public Function INISections(ByVal FileName As String, ByRef Sections() As String) As Boolean
-        Dim sReturnString As String = New [String](" "c, 4096)
+        Dim sReturnString As String = New String(" "c, 4096)
         Dim p As Integer
         Dim iResult As UInteger
         Dim sTmp As String
