@@ -295,7 +295,7 @@ Friend Class ucLoadedVehicle
                     ThisElement &= (cData.Group Mod 16).ToString("X")
 
                     For Each Bdata In cData.Data
-                        ThisElement &= (Bdata).ToString("X2")
+                        ThisElement &= Bdata.ToString("X2")
                     Next
 
                     W.WriteLine(ThisElement)
@@ -311,24 +311,24 @@ Friend Class ucLoadedVehicle
     End Sub
 
     Private Sub ShowModules(ByVal NodeID As UShort)
-        Dim D As String
+        Dim ModuleName As String
 
         Vehicle.SortAll()
 
         cmbModules.Items.Clear()
 
         For I As Integer = 0 To Vehicle.Nodes.Count - 1
-            D = String.Empty
+            ModuleName = String.Empty
             With Vehicle.Nodes(I)
                 ' The parameter is reused: on a match it becomes that node's list index, which is
                 ' then used as SelectedIndex.
                 If NodeID = .NodeID Then
                     NodeID = CUShort(I)
                 End If
-                ModuleDictionary.TryGetValue(.NodeID, D)
+                ModuleDictionary.TryGetValue(.NodeID, ModuleName)
                 ' Items must start with the hex node ID and a space. ShowNode splits on the space
                 ' and ShowNodeByID matches on the prefix.
-                cmbModules.Items.Add(.NodeID.ToString("X") & " (" & D & ")")
+                cmbModules.Items.Add(.NodeID.ToString("X") & " (" & ModuleName & ")")
             End With
         Next
 
@@ -434,10 +434,9 @@ Friend Class ucLoadedVehicle
                             ShowMatch = cData.Match(I)
                         End If
                         D = BinByte(cData.Data(I))
-                        For B1 As Integer = 7 To 0 Step -1
-                            ' Character 0 of the binary string is bit 7, so bit B1 sits at index 7
-                            ' - B1.
-                            AppendText(D(7 - B1), (ShowMatch And (1 << B1)) > 0)
+                        For Bit As Integer = 7 To 0 Step -1
+                            ' Character 0 of the binary string is bit 7, so Bit sits at index 7 - Bit.
+                            AppendText(D(7 - Bit), (ShowMatch And (1 << Bit)) > 0)
                         Next
 
                         AppendText(" ", False)
@@ -494,9 +493,9 @@ Friend Class ucLoadedVehicle
 
     End Sub
 
-    Public Sub MatchNode(ByVal MatchNode As cNode)
+    Public Sub MatchNode(ByVal CompareNode As cNode)
         If Not CurrentNode Is Nothing Then
-            CurrentNode.CompareData(MatchNode)
+            CurrentNode.CompareData(CompareNode)
             ' The node is redrawn after comparing so the display reflects the new match data.
             ShowNode()
         End If
