@@ -88,22 +88,22 @@ Class ABTypes
         Public Data As New List(Of Byte)
         Public Nodes As New List(Of cNode)
         Public Function FindNode(ByVal NodeID As UShort, Optional ByVal Create As Boolean = True) As cNode
-            Dim NewNode As cNode = Nothing
+            Dim Node As cNode = Nothing
             For Each O In Nodes
                 If O.NodeID = NodeID Then
-                    NewNode = O
+                    Node = O
                     Exit For
                 End If
             Next
             If Create = False Then
-                Return NewNode
+                Return Node
             End If
-            If NewNode Is Nothing Then
-                NewNode = New cNode
-                Nodes.Add(NewNode)
-                NewNode.NodeID = NodeID
+            If Node Is Nothing Then
+                Node = New cNode
+                Nodes.Add(Node)
+                Node.NodeID = NodeID
             End If
-            Return NewNode
+            Return Node
         End Function
         Public Sub SortAll()
             ' A new instance serves only as the comparer; List.Sort is unstable, so equal keys may
